@@ -1,0 +1,33 @@
+Option Strict On
+Option Explicit On
+
+Namespace My
+
+    'アプリケーション フレームワーク: mFrmSK0422 を起動フォームとします
+    Partial Friend Class MyApplication
+
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
+        Public Sub New()
+            MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            Me.IsSingleInstance = False
+            Me.EnableVisualStyles = True
+            Me.SaveMySettingsOnExit = False
+            Me.ShutDownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
+        End Sub
+
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.SK0422.mFrmSK0422
+            AddHandler Me.MainForm.Shown, AddressOf MainForm_Shown
+        End Sub
+
+        'Mono は無効なフォームの Close を無視するため、表示処理（範囲指定画面）が終わっても
+        '開いていれば、有効にして閉じます
+        Private Sub MainForm_Shown(ByVal sender As Object, ByVal e As Global.System.EventArgs)
+            If Not Me.MainForm.IsDisposed Then
+                Me.MainForm.Enabled = True
+                Me.MainForm.Close()
+            End If
+        End Sub
+    End Class
+End Namespace
