@@ -73,11 +73,15 @@ Public Class Frmモニター明細
         mintKISETU_Free_MAX = 0
     End Sub
 
-    Protected Overrides Sub OnShown(ByVal e As EventArgs)
-        MyBase.OnShown(e)
-        Refresh()
-        subデータ取得()
-        Close()
+    '表示のたびに（Shown は最初の表示だけのため）取得して閉じます
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        MyBase.OnVisibleChanged(e)
+        If Visible Then
+            BeginInvoke(New MethodInvoker(Sub()
+                                              subデータ取得()
+                                              Close()
+                                          End Sub))
+        End If
     End Sub
 
     Private Sub subデータ取得()

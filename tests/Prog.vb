@@ -13,6 +13,7 @@ Public Module Prog
     'to the thread that first used it.
     Private mRuns As New Concurrent.BlockingCollection(Of Action)
     Private mEnded As New ManualResetEventSlim(True)
+    Private mShown As New ManualResetEventSlim(False)
     Private mUIThread As Thread
 
     'SQL on a connection of the test's own (values @P0, @P1 ...). It leaves the program's module
@@ -47,9 +48,15 @@ Public Module Prog
            "(5, 3, 1, @P0, 105, 1, 2, 4900000000028, 20, 100, 'S-02', 1, 1, 2, 2900, 6, 17400)", intDate)
     End Sub
 
-    'Starts the program with its shipped settings and the given screen definition (Nothing: none, the program writes it).
-    Public Sub Start(Optional ByVal strDefinition As String = Nothing)
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), Path.Combine(AppPath, "INI", "初期設定.xml"), True)
+    'Starts the program with its shipped settings (strSetting: one element put in place of its
+    'namesake) and the given screen definition (Nothing: none, the program writes it).
+    Public Sub Start(Optional ByVal strDefinition As String = Nothing, Optional ByVal strSetting As String = Nothing)
+        Dim strIni As String = File.ReadAllText(Path.Combine(AppPath, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), Encoding.GetEncoding("Shift_JIS"))
+
+        If strSetting IsNot Nothing Then
+            strIni = Text.RegularExpressions.Regex.Replace(strIni, "<" & strSetting.Substring(1, strSetting.IndexOf(">") - 1) & "( />|>.*?</.*?>)", strSetting)
+        End If
+        File.WriteAllText(Path.Combine(AppPath, "INI", "初期設定.xml"), strIni, Encoding.GetEncoding("Shift_JIS"))
         File.Delete(Path.Combine(AppPath, "INI", "SK0422_移動入荷リスト.xml"))
         If strDefinition IsNot Nothing Then
             File.WriteAllText(Path.Combine(AppPath, "INI", "SK0422_移動入荷リスト.xml"), strDefinition, Encoding.GetEncoding("Shift_JIS"))
@@ -66,7 +73,7 @@ Public Module Prog
             mUIThread.Start()
         End If
 
-        Dlg = Nothing
+        mShown.Reset()
         mEnded.Reset()
         mRuns.Add(Sub()
                       Try
@@ -79,13 +86,13 @@ Public Module Prog
                           mcnnMate = New NpgsqlConnection
                           gintRbn1_Type = 0 : gintRbn2_Type = 0 : gintRbn3_Type = 0
                           Dlg = gFrmプリント範囲
+                          AddHandler Dlg.Shown, Sub() mShown.Set()
                           GetType(mFrmSK0422).Assembly.EntryPoint.Invoke(Nothing, New Object() {New String() {}})
                       Finally
                           mEnded.Set()
                       End Try
                   End Sub)
-        WaitFor(Function() Dlg IsNot Nothing AndAlso Dlg.Visible)
-        UI(Sub() Application.DoEvents())
+        Assert.True(mShown.Wait(30000), "the dialog did not show")
     End Sub
 
     'Ends the program with F1 and waits for it.

@@ -1,0 +1,40 @@
+Public Class CsvTests
+
+    Private ReadOnly mstrDir As String = Path.Combine(Path.GetTempPath(), "sk0422csv")
+
+    'Store 1 ～ 1 on the rows' date; F8 answers the save dialog with strFile (Nothing: cancel).
+    Private Sub F8(ByVal intDate As Integer, ByVal strFile As String)
+        SetText(Dlg.txt店舗From, "1")
+        SetText(Dlg.txt店舗To, "1")
+        SetText(Dlg.txt日付From, Format(intDate, "0000/00/00"))
+        SetText(Dlg.txt日付To, Format(intDate, "0000/00/00"))
+        Key(8)
+    End Sub
+
+    <Fact>
+    Public Sub F8_WritesReceivedLinesSummedAndNamed()
+        Dim strFile As String = Path.Combine(mstrDir, "out.csv")
+
+        Directory.CreateDirectory(mstrDir)
+        File.Delete(strFile)
+        Seed(20261202)
+        Start()
+        Try
+            F8(20261202, strFile)
+            AnswerSave(strFile)
+            WaitMsg(27)
+        Finally
+            Finish()
+        End Try
+
+        Dim strLines() As String = File.ReadAllText(strFile, Encoding.GetEncoding("Shift_JIS")).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal({"移動入荷リスト(SK0422)",
+                      "入荷店舗コード,入荷店舗名称,出荷店舗コード,出荷店舗名称,処理日付,伝票番号,担当者コード,担当者名称,商品,商品名称,アイテム,ブランド,品番,カラー,サイズ,季節,数量,売単価,売価合計,",
+                      "1,本店,2,駅前店,20261202,101,1,山田,4900000000011,ブラウス,婦人服,100,B-01,白,Ｍ,春,5,3900,19500,",
+                      "1,本店,2,駅前店,20261202,101,1,山田,4900000000028,シャツ,紳士服,100,S-02,白,Ｍ,夏,1,2900,2900,",
+                      "1,本店,3,港店,20261202,102,2,佐藤,4900000000028,シャツ,紳士服,100,S-02,白,Ｍ,夏,4,2900,11600,"}, strLines)
+        'F1 keeps the folder of the last CSV in the settings
+        Assert.Contains("<XmlCSV_WRITE_PATHLast>" & mstrDir & "</XmlCSV_WRITE_PATHLast>", File.ReadAllText(Path.Combine(AppPath, "INI", "初期設定.xml"), Encoding.GetEncoding("Shift_JIS")))
+    End Sub
+
+End Class
