@@ -579,7 +579,7 @@ Public Class RptSK0422_Out
                         ' text alone. A flag cannot be both 1 and 10, so this row and the range
                         ' row above are never both added for one item.
                         If .gudt項目Data(i).mintFlag = 10 Or _
-                           .gudt項目Data(i).mintFlag = 10 Then
+                           .gudt項目Data(i).mintFlag = 11 Then
                             intJ += 1
                             drwNew = dtbTitle.NewRow
                             drwNew("POSY") = .gudt項目Data(i).mintPosY

@@ -37,4 +37,68 @@ Public Class CsvTests
         Assert.Contains("<XmlCSV_WRITE_PATHLast>" & mstrDir & "</XmlCSV_WRITE_PATHLast>", File.ReadAllText(Path.Combine(AppPath, "INI", "初期設定.xml"), Encoding.GetEncoding("Shift_JIS")))
     End Sub
 
+    <Fact>
+    Public Sub F8_NoRowsShowsMessage15_ACancelledSaveShowsMessage21AndWritesNothing()
+        Dim strFile As String = Path.Combine(Environment.CurrentDirectory, "移動入荷リスト_SK0422.csv")
+
+        Seed(20261211)
+        Start()
+        Try
+            F8(20261231, Nothing)
+            Assert.Equal(Db("SELECT MSG FROM MSG WHERE CD = 15"), AnswerMsg())
+
+            File.Delete(strFile)
+            F8(20261211, Nothing)
+            AnswerSave(Nothing)
+            WaitMsg(21)
+            Assert.False(File.Exists(strFile))
+        Finally
+            Finish()
+        End Try
+    End Sub
+
+    'The fetch of the transfer table as the program sets it up: ranges, the trade type, free sets.
+    <Fact>
+    Public Sub Fetch_TakesTheRangesTradeTypeAndFreeSets()
+        Seed(20261212)
+        Start()
+        Try
+            Dim fetch = Function(setup As Action(Of Frmモニター明細)) As String
+                            Return UI(Function()
+                                          With gFrmモニター明細
+                                              .subPara_new()
+                                              .gintTABLE = 38
+                                              .gPara取得M(8).blnGetFlag = True
+                                              .gPara取得M(20).blnGetFlag = True
+                                              .gPara基本(1).blnWhereFlag = True
+                                              .gPara基本(1).lngFrom = 20261212
+                                              .gPara基本(1).lngTo = 20261212
+                                              .gPara基本(3).intOrderBy = 1
+                                              .gPara基本(20).intOrderBy = 2
+                                              setup(gFrmモニター明細)
+                                              .ShowDialog()
+                                              Return String.Join(" ", .gdtbOutTableM.Rows.Cast(Of DataRow).Select(Function(r) r("TENPO") & "/" & r("DENP")))
+                                          End With
+                                      End Function)
+                        End Function
+
+            Assert.Equal("1/101 1/101 1/101 1/102 1/103 2/104 3/105", fetch(Sub(m) Return))
+            Assert.Equal("1/101 1/101 1/101 1/102 2/104 3/105", fetch(Sub(m) m.gPara基本(18) = New Frmモニター明細.udtPara基本 With {.blnWhereFlag = True, .lngFrom = 2, .lngTo = 2}))
+            Assert.Equal("2/104 3/105", fetch(Sub(m) m.gPara基本(3) = New Frmモニター明細.udtPara基本 With {.blnWhereFlag = True, .lngFrom = 2, .lngTo = 3, .intOrderBy = 1}))
+            Assert.Equal("1/101 1/102 3/105", fetch(Sub(m) m.gPara基本(31) = New Frmモニター明細.udtPara基本 With {.blnWhereFlag = True, .strFrom = "S-02", .strTo = "S-02"}))
+            Assert.Equal("1/101 1/102 3/105", fetch(Sub(m)
+                                                          m.gPara基本(6).blnWhereFlag = True
+                                                          m.mblnBumonFree = True
+                                                          m.mudtBUMON_SET = {20}
+                                                      End Sub))
+            'an empty pick matches nothing
+            Assert.Equal("", fetch(Sub(m)
+                                       m.gPara基本(6).blnWhereFlag = True
+                                       m.mblnBumonFree = True
+                                   End Sub))
+        Finally
+            Finish()
+        End Try
+    End Sub
+
 End Class
