@@ -50,6 +50,16 @@ Namespace DataDynamics.ActiveReports
                 Next
             End Using
         End Sub
+
+        ''' <summary>The page drawn on a bitmap of dpi pixels per inch (printing and PDF use it).</summary>
+        Public Function ToBitmap(ByVal dpi As Integer) As Bitmap
+            Dim bmp As New Bitmap(CInt(Width * dpi), CInt(Height * dpi))
+            bmp.SetResolution(dpi, dpi)
+            Using g = Graphics.FromImage(bmp)
+                Draw(g, dpi)
+            End Using
+            Return bmp
+        End Function
     End Class
 
     Public Class Bookmark
@@ -79,8 +89,9 @@ Namespace DataDynamics.ActiveReports
                 AddHandler pd.PrintPage,
                     Sub(sender, e)
                         e.Graphics.PageUnit = GraphicsUnit.Display
-                        e.Graphics.TranslateTransform(-e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY)
-                        Pages(i).Draw(e.Graphics, 100)
+                        Using bmp = Pages(i).ToBitmap(200)
+                            e.Graphics.DrawImage(bmp, -e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY, Pages(i).Width * 100, Pages(i).Height * 100)
+                        End Using
                         i += 1
                         e.HasMorePages = i < Pages.Count
                     End Sub

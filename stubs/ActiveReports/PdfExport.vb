@@ -17,11 +17,7 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
                     Dim pg = pdf.AddPage()
                     pg.Width = XUnit.FromInch(p.Width)
                     pg.Height = XUnit.FromInch(p.Height)
-                    Using bmp As New Bitmap(CInt(p.Width * Dpi), CInt(p.Height * Dpi)), ms As New MemoryStream
-                        bmp.SetResolution(Dpi, Dpi)
-                        Using g = Graphics.FromImage(bmp)
-                            p.Draw(g, Dpi)
-                        End Using
+                    Using bmp = p.ToBitmap(Dpi), ms As New MemoryStream
                         bmp.Save(ms, ImageFormat.Png)
                         ms.Position = 0
                         Using img = XImage.FromStream(ms), gfx = XGraphics.FromPdfPage(pg)
