@@ -25,7 +25,7 @@ Public Class Frmプリント範囲
     Public gudt項目Data() As udt項目Data
     Public mstr画面定義_File As String
 
-    Public WithEvents CntHP As New cntHP.cntHeadPanel
+    Public CntHP As New cntHP.cntHeadPanel
     Public WithEvents CntFP As New cntFp.cntFKeyPanel
     Public Fkey(24) As Boolean
     Public mblnChk_Cancel As Boolean

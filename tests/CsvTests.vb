@@ -101,4 +101,26 @@ Public Class CsvTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Settings_ProductNamesByStoreColourAndSizeFromTheRowsStoreTypes()
+        Dim strFile As String = Path.Combine(mstrDir, "settings.csv")
+
+        Directory.CreateDirectory(mstrDir)
+        Seed(20261213)
+        Db("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1) VALUES (1, 999, 40, 1), (1, 999, 49, 1), (1, 999, 50, 1), (1, 999, 78, 1)")
+        Db("INSERT INTO SYOHN VALUES (1, 4900000000011, '本店ブラウス')")
+        Db("UPDATE IDO SET COLOR = 'ホワイト', SSIZE = 'ミディアム'")
+        Start()
+        Try
+            Assert.Equal(3, gdtbTenpo_gyoutai.Rows.Count)
+            F8(20261213, strFile)
+            AnswerSave(strFile)
+            WaitMsg(27)
+        Finally
+            Finish()
+        End Try
+        Assert.Equal({"4900000000011,本店ブラウス,婦人服,100,B-01,ホワイト,ミディアム", "4900000000028,,紳士服,100,S-02,ホワイト,ミディアム"},
+                     File.ReadAllLines(strFile, Encoding.GetEncoding("Shift_JIS")).Skip(2).Take(2).Select(Function(l) String.Join(",", l.Split(","c).Skip(8).Take(7))))
+    End Sub
+
 End Class
