@@ -113,8 +113,8 @@ Public Class Frmプリント範囲
 
         With gudt項目Data(i)
             lblName.Text = .mstrName.Trim
-            lblName.SetBounds(.mintPosX - 200, .mintPosY + 3, 195, 20)
-            lblName.TextAlign = ContentAlignment.MiddleRight
+            lblName.AutoSize = True
+            lblName.Location = New Point(.mintPosX - 5 - lblName.PreferredWidth, .mintPosY + 4)
             lblName.Visible = (.mintFlag = 1 Or .mintFlag = 10 Or .mintFlag = 11)
 
             subTxt_Layout(mtxtFrom(i), i, .mintPosX, .mintFlag = 1)
