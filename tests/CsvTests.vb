@@ -106,6 +106,7 @@ Public Class CsvTests
         Dim strFile As String = Path.Combine(mstrDir, "settings.csv")
 
         Directory.CreateDirectory(mstrDir)
+        File.Delete(strFile)
         Seed(20261213)
         Db("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1) VALUES (1, 999, 40, 1), (1, 999, 49, 1), (1, 999, 50, 1), (1, 999, 78, 1)")
         Db("INSERT INTO SYOHN VALUES (1, 4900000000011, '本店ブラウス')")

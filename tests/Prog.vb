@@ -102,11 +102,18 @@ Public Module Prog
     End Sub
 
     Public Sub UI(ByVal act As Action)
-        Dlg.Invoke(act)
+        UI(Function()
+               act()
+               Return True
+           End Function)
     End Sub
 
+    'Runs fnc on the program's UI thread; a program that does not answer fails the test.
     Public Function UI(Of T)(ByVal fnc As Func(Of T)) As T
-        Return Dlg.Invoke(fnc)
+        Dim ar As IAsyncResult = Dlg.BeginInvoke(fnc)
+
+        Assert.True(ar.AsyncWaitHandle.WaitOne(30000), "the program did not answer")
+        Return Dlg.EndInvoke(ar)
     End Function
 
     'A function key as the user presses it on the dialog (13-24: Shift + F1-F12); does not wait for it.
