@@ -89,6 +89,7 @@ Public Class Frmモニター明細
         Dim strWhere As String = ""
         Dim strOrder As String = ""
         Dim i, j As Integer
+        Dim intSET() As Integer
         Dim cmd As New NpgsqlCommand
         Dim dtbWork As New DataTable
 
@@ -102,19 +103,16 @@ Public Class Frmモニター明細
             With gPara基本(i)
                 If .blnWhereFlag And mstr条件列(i) <> "" Then
                     strWhere &= " AND " & mstr条件列(i)
-                    Select Case True
-                        Case fnc自由選択(i) IsNot Nothing
-                            strWhere &= " = ANY(@F" & i & ")"
-                            cmd.Parameters.AddWithValue("F" & i, fnc自由選択(i))
-                        Case i = 31
-                            strWhere &= " BETWEEN @F" & i & " AND @T" & i
-                            cmd.Parameters.AddWithValue("F" & i, .strFrom)
-                            cmd.Parameters.AddWithValue("T" & i, .strTo)
-                        Case Else
-                            strWhere &= " BETWEEN @F" & i & " AND @T" & i
-                            cmd.Parameters.AddWithValue("F" & i, .lngFrom)
-                            cmd.Parameters.AddWithValue("T" & i, .lngTo)
-                    End Select
+                    intSET = fnc自由選択(i)
+                    If intSET IsNot Nothing Then
+                        strWhere &= " = ANY(@F" & i & ")"
+                        cmd.Parameters.AddWithValue("F" & i, intSET)
+                    Else
+                        '31 品番は文字の範囲
+                        strWhere &= " BETWEEN @F" & i & " AND @T" & i
+                        cmd.Parameters.AddWithValue("F" & i, IIf(i = 31, .strFrom, .lngFrom))
+                        cmd.Parameters.AddWithValue("T" & i, IIf(i = 31, .strTo, .lngTo))
+                    End If
                 End If
             End With
         Next
