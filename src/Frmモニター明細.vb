@@ -73,13 +73,14 @@ Public Class Frmモニター明細
         mintKISETU_Free_MAX = 0
     End Sub
 
-    '表示のたびに（Shown は最初の表示だけのため）取得して閉じます
+    '表示のたびに（Shown は最初の表示だけのため）取得して閉じます。Mono は別のモーダル画面が
+    'アクティブな間の Close を無視するため、DialogResult でモーダル表示を終えます
     Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
         MyBase.OnVisibleChanged(e)
         If Visible Then
             BeginInvoke(New MethodInvoker(Sub()
                                               subデータ取得()
-                                              Close()
+                                              DialogResult = DialogResult.OK
                                           End Sub))
         End If
     End Sub
