@@ -15,6 +15,10 @@ Public Module Prog
     Private mEnded As New ManualResetEventSlim(True)
     Private mShown As New ManualResetEventSlim(False)
     Private mUIThread As Thread
+    'a control of the UI thread, to run code there while the program has no dialog yet
+    Private mUI As Control
+    'what the program's start threw, if anything
+    Public Failure As Exception
 
     'SQL on a connection of the test's own (values @P0, @P1 ...). It leaves the program's module
     'alone: that must first be used on the UI thread.
@@ -49,8 +53,9 @@ Public Module Prog
     End Sub
 
     'Starts the program with its shipped settings (strSetting: one element put in place of its
-    'namesake) and the given screen definition (Nothing: none, the program writes it).
-    Public Sub Start(Optional ByVal strDefinition As String = Nothing, Optional ByVal strSetting As String = Nothing)
+    'namesake) and the given screen definition (Nothing: none, the program writes it); blnShown:
+    'waits for the dialog.
+    Public Sub Start(Optional ByVal strDefinition As String = Nothing, Optional ByVal strSetting As String = Nothing, Optional ByVal blnShown As Boolean = True)
         Dim strIni As String = File.ReadAllText(Path.Combine(AppPath, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), Encoding.GetEncoding("Shift_JIS"))
 
         If strSetting IsNot Nothing Then
@@ -64,6 +69,8 @@ Public Module Prog
 
         If mUIThread Is Nothing Then
             mUIThread = New Thread(Sub()
+                                       mUI = New Control
+                                       mUI.CreateControl()
                                        For Each run As Action In mRuns.GetConsumingEnumerable()
                                            run()
                                        Next
@@ -75,6 +82,7 @@ Public Module Prog
 
         mShown.Reset()
         mEnded.Reset()
+        Failure = Nothing
         mRuns.Add(Sub()
                       Try
                           'a fresh set of the program's globals, as at a new start
@@ -88,17 +96,25 @@ Public Module Prog
                           Dlg = gFrmプリント範囲
                           AddHandler Dlg.Shown, Sub() mShown.Set()
                           GetType(mFrmSK0422).Assembly.EntryPoint.Invoke(Nothing, New Object() {New String() {}})
+                      Catch ex As Exception
+                          Failure = ex
                       Finally
                           mEnded.Set()
                       End Try
                   End Sub)
-        Assert.True(mShown.Wait(30000), "the dialog did not show")
+        Assert.True(Not blnShown OrElse mShown.Wait(30000), "the dialog did not show")
     End Sub
 
     'Ends the program with F1 and waits for it.
     Public Sub Finish()
         Key(1)
-        Assert.True(mEnded.Wait(20000), "the program did not end on F1")
+        Ended("the program did not end on F1")
+    End Sub
+
+    'Waits for the program to end, without an exception.
+    Public Sub Ended(ByVal strMsg As String)
+        Assert.True(mEnded.Wait(20000), strMsg)
+        Assert.Null(Failure)
     End Sub
 
     Public Sub UI(ByVal act As Action)
@@ -110,10 +126,10 @@ Public Module Prog
 
     'Runs fnc on the program's UI thread; a program that does not answer fails the test.
     Public Function UI(Of T)(ByVal fnc As Func(Of T)) As T
-        Dim ar As IAsyncResult = Dlg.BeginInvoke(fnc)
+        Dim ar As IAsyncResult = mUI.BeginInvoke(fnc)
 
         Assert.True(ar.AsyncWaitHandle.WaitOne(30000), "the program did not answer")
-        Return Dlg.EndInvoke(ar)
+        Return mUI.EndInvoke(ar)
     End Function
 
     'A function key as the user presses it on the dialog (13-24: Shift + F1-F12); does not wait for it.

@@ -38,6 +38,13 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub BrokenDefinition_ShowsMessage90AndEnds()
+        Start("<XmlData><broken", blnShown:=False)
+        Assert.Equal(Db("SELECT MSG FROM MSG WHERE CD = 90"), AnswerMsg())
+        Ended("the program did not end after message 90")
+    End Sub
+
+    <Fact>
     Public Sub InputCheck_FlagsABadBoxUntilCorrected_F5ShowsMessage17AndFetchesNothing()
         Start()
         Try

@@ -18,7 +18,18 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.SK0422.mFrmSK0422
+            AddHandler Me.MainForm.Load, AddressOf MainForm_Load
             AddHandler Me.MainForm.Shown, AddressOf MainForm_Shown
+        End Sub
+
+        'Mono は Load 中の Close（画面定義ファイルのエラー）も無視して Shown を起こすため、
+        'Close されていれば（Form.closed）Shown を起こさず（Form.shown_raised）、表示処理のあとと同じく閉じます
+        Private Sub MainForm_Load(ByVal sender As Object, ByVal e As Global.System.EventArgs)
+            Const bf As Global.System.Reflection.BindingFlags = Global.System.Reflection.BindingFlags.NonPublic Or Global.System.Reflection.BindingFlags.Instance
+            If CBool(GetType(Global.System.Windows.Forms.Form).GetField("closed", bf).GetValue(Me.MainForm)) Then
+                GetType(Global.System.Windows.Forms.Form).GetField("shown_raised", bf).SetValue(Me.MainForm, True)
+                Me.MainForm.BeginInvoke(New Global.System.EventHandler(AddressOf MainForm_Shown), Me.MainForm, Global.System.EventArgs.Empty)
+            End If
         End Sub
 
         'Mono は無効なフォームの Close を無視するため、表示処理（範囲指定画面）が終わっても
