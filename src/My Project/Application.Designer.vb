@@ -23,10 +23,11 @@ Namespace My
         End Sub
 
         'Mono は Load 中の Close（画面定義ファイルのエラー）も無視して Shown を起こすため、
-        'Close されていれば（Form.closed）Shown を起こさず（Form.shown_raised）、表示処理のあとと同じく閉じます
+        'Close されていれば（Mono の Form.closed）Shown を起こさず（Form.shown_raised）、表示処理のあとと同じく閉じます
         Private Sub MainForm_Load(ByVal sender As Object, ByVal e As Global.System.EventArgs)
             Const bf As Global.System.Reflection.BindingFlags = Global.System.Reflection.BindingFlags.NonPublic Or Global.System.Reflection.BindingFlags.Instance
-            If CBool(GetType(Global.System.Windows.Forms.Form).GetField("closed", bf).GetValue(Me.MainForm)) Then
+            Dim fldClosed As Global.System.Reflection.FieldInfo = GetType(Global.System.Windows.Forms.Form).GetField("closed", bf)
+            If fldClosed IsNot Nothing AndAlso CBool(fldClosed.GetValue(Me.MainForm)) Then
                 GetType(Global.System.Windows.Forms.Form).GetField("shown_raised", bf).SetValue(Me.MainForm, True)
                 Me.MainForm.BeginInvoke(New Global.System.EventHandler(AddressOf MainForm_Shown), Me.MainForm, Global.System.EventArgs.Empty)
             End If
