@@ -855,7 +855,7 @@ Public Class mFrmSK0422
         If mXml画面定義.Xml年月日５ = Nothing Then
         Else
             strData = Split(mXml画面定義.Xml年月日５, ",")
-            Call sub各項目定義変換処理(strData, 23)
+            Call sub各項目定義変換処理(strData, 24)
         End If
 
         If mXml画面定義.Xml店舗１ = Nothing Then
