@@ -8,7 +8,7 @@ Public Class RptSK0422_Out
     ''' <summary>
     ''' Counts formatted detail rows for shading. It starts at 1 and is never reset.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintDetail_Cnt As Integer = 1
 
     ''' <summary>
     ''' Captured once, when the report object is built, because field initializers run inside New
@@ -309,7 +309,7 @@ Public Class RptSK0422_Out
     ''' Called once per record. Setting EOF to True ends the data. When intMax is 0, the first call
     ''' ends the report with no detail rows.
     ''' </summary>
-    Private Sub RptSK0422_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptSK0422_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
         '　件数チェック
         If mintI > intMax - 1 Then
             eArgs.EOF = True '次のレコードがない場合にTrueをセット
@@ -367,12 +367,12 @@ Public Class RptSK0422_Out
         ' slip repeat the same path.
         Me.Detail.AddBookmark("(出荷店舗：" & lblOutTenpoCD.Text & ")" & lblOutTenpoNM.Text & "\(処理日付：" & lblSDATE.Text & ")\(伝票番号：" & lblDENP.Text & ")")
         '奇数の項目は背景色をつける
-        If i Mod 2 = 0 Then
+        If mintDetail_Cnt Mod 2 = 0 Then
             Detail.BackColor = System.Drawing.Color.WhiteSmoke
         Else
             Detail.BackColor = System.Drawing.Color.White
         End If
-        i += 1
+        mintDetail_Cnt += 1
     End Sub
 
     ''' <summary>
