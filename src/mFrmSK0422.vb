@@ -4,8 +4,8 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.Data.OracleClient
 Imports NnsTextBox.NnsTextBox
-Imports ActiveReports
-Imports ActiveReports.Export.Pdf
+Imports DataDynamics.ActiveReports
+Imports DataDynamics.ActiveReports.Export.Pdf
 Imports System
 Imports System.Drawing
 Imports System.IO
@@ -16,7 +16,7 @@ Imports System.Xml.Serialization
 Imports clsCommDB.clsCommDB
 Imports cntFp.cntFKeyPanel
 Imports cntHP.cntHeadPanel
-Imports ActiveReports.ActiveReport
+Imports DataDynamics.ActiveReports.ActiveReport
 Imports clsCommDB
 
 Public Class mFrmSK0422
