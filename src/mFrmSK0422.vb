@@ -566,36 +566,36 @@ Public Class mFrmSK0422
         rowINSERT.Item("SYOHN") = gItemData.lngSYOHN
         ' Descriptive fields and the unit prices DKIN and UKIN come only from the first raw row
         ' seen for a key. Later rows with the same key only add to the totals.
-        rowINSERT.Item("TENPO") = CInt(dROW.Item(("TENPO")))
-        rowINSERT.Item("ATEN") = CInt(dROW.Item(("ATEN")))
-        rowINSERT.Item("SDATE") = CInt(dROW.Item(("S_DATE")))
-        rowINSERT.Item("DENP") = CInt(dROW.Item(("DENP")))
-        rowINSERT.Item("TANTO") = CLng(dROW.Item(("TANTO")))
-        rowINSERT.Item("NM") = gFnc商品名称取得(dROW.Item(("TENPO")), gItemData.lngSYOHN)
+        rowINSERT.Item("TENPO") = CInt(dROW.Item("TENPO"))
+        rowINSERT.Item("ATEN") = CInt(dROW.Item("ATEN"))
+        rowINSERT.Item("SDATE") = CInt(dROW.Item("S_DATE"))
+        rowINSERT.Item("DENP") = CInt(dROW.Item("DENP"))
+        rowINSERT.Item("TANTO") = CLng(dROW.Item("TANTO"))
+        rowINSERT.Item("NM") = gFnc商品名称取得(dROW.Item("TENPO"), gItemData.lngSYOHN)
 
-        rowINSERT.Item("BUMON") = CInt(dROW.Item(("BUMON")))
-        rowINSERT.Item("MAKER") = CInt(dROW.Item(("MAKER")))
-        rowINSERT.Item("HINBAN") = CStr(dROW.Item(("HINBAN")))
+        rowINSERT.Item("BUMON") = CInt(dROW.Item("BUMON"))
+        rowINSERT.Item("MAKER") = CInt(dROW.Item("MAKER"))
+        rowINSERT.Item("HINBAN") = CStr(dROW.Item("HINBAN"))
 
         ' A Color_Select of 0 looks the colour name up by number. Any other value takes the colour
         ' text from the raw row. Size follows the same rule with its own setting.
         If gintColor_Select = 0 Then
-            rowINSERT.Item("COLORNM") = gfncその他名取得(8, dROW.Item(("COLONO")))
+            rowINSERT.Item("COLORNM") = gfncその他名取得(8, dROW.Item("COLONO"))
         Else
-            rowINSERT.Item("COLORNM") = CStr(dROW.Item(("COLOR")))
+            rowINSERT.Item("COLORNM") = CStr(dROW.Item("COLOR"))
         End If
 
         If gintSize_Select = 0 Then
-            rowINSERT.Item("SIZENM") = gfncその他名取得(6, dROW.Item(("SIZENO")))
+            rowINSERT.Item("SIZENM") = gfncその他名取得(6, dROW.Item("SIZENO"))
         Else
-            rowINSERT.Item("SIZENM") = CStr(dROW.Item(("SSIZE")))
+            rowINSERT.Item("SIZENM") = CStr(dROW.Item("SSIZE"))
         End If
 
 
-        rowINSERT.Item("KISETU") = CInt(dROW.Item(("KISETU")))
+        rowINSERT.Item("KISETU") = CInt(dROW.Item("KISETU"))
 
-        rowINSERT.Item("DKIN") = CDec(dROW.Item(("DKIN")))
-        rowINSERT.Item("UKIN") = CDec(dROW.Item(("UKIN")))
+        rowINSERT.Item("DKIN") = CDec(dROW.Item("DKIN"))
+        rowINSERT.Item("UKIN") = CDec(dROW.Item("UKIN"))
 
         ' New rows get KOSU, DKEI and UKEI from the column DefaultValue 0 set in SubDataMain_Set,
         ' so this first addition starts from zero. Without those defaults, CDec on DBNull would
@@ -614,9 +614,9 @@ Public Class mFrmSK0422
         Dim decDKEI As Decimal
         Dim decUKEI As Decimal
 
-        decKOSU = dROW.Item(("KOSU"))
-        decDKEI = dROW.Item(("DKEI"))
-        decUKEI = dROW.Item(("UKEI"))
+        decKOSU = dROW.Item("KOSU")
+        decDKEI = dROW.Item("DKEI")
+        decUKEI = dROW.Item("UKEI")
 
         ' The running totals are summed per SEQ and product. For example, raw rows for SEQ 3 and
         ' one product with KOSU 2 and then 5 end up as a single row with KOSU 7. DKEI and UKEI
