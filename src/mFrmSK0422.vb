@@ -53,7 +53,7 @@ Public Class mFrmSK0422
     Private Sub mFrmSK0422_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         ' The operator, level and last CSV path are copied back before the common shutdown and
-        ' before gobjCommDB is released at 118. After that they cannot be reached.
+        ' before gobjCommDB is released below. After that they cannot be reached.
         gobjCommDB.Xml初期設定.Xml担当者 = Format(glngIni担当者, "00000")
         gobjCommDB.Xml初期設定.Xml担当Level = Format(gintIni担当Level, "0")
         gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast = gstrIniCSV_WRITE_PATHLast
@@ -295,8 +295,8 @@ Public Class mFrmSK0422
         gobj日付管理.mint期首 = gint期首
         gobj日付管理.mint締日 = gint締日
 
-        ' The start date and time read from the database at 185 are replaced here by the local
-        ' clock.
+        ' The start date and time read from the database by pfcGetSysdate are replaced here by the
+        ' local clock.
         gintSTART_Date = Format(Now, "yyyyMMdd")
         gintSTART_Time = Format(Now, "HHmmss")
 
@@ -435,8 +435,8 @@ Public Class mFrmSK0422
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
             .CntHP.mcntHP_Disp()
 
-            ' These flags override the ones copied at 461. F3, F13 and F17 end up enabled although
-            ' the panel setup marked them off.
+            ' These flags override the ones copied from the panel above. F3, F13 and F17 end up
+            ' enabled although the panel setup marked them off.
             .Fkey(1) = True
             .Fkey(3) = True
             .Fkey(5) = True
@@ -603,8 +603,8 @@ Public Class mFrmSK0422
         Call subMain_Update(dROW, rowINSERT)
 
 
-        ' The row is added only after its totals are filled. Find at 570 already showed that the
-        ' SEQ and SYOHN pair is absent, so Add cannot break the primary key.
+        ' The row is added only after its totals are filled. Find in subRowData_Syori already
+        ' showed that the SEQ and SYOHN pair is absent, so Add cannot break the primary key.
         gdtbMain.Rows.Add(rowINSERT)
 
     End Sub
